@@ -378,6 +378,10 @@ Class Program
                             Exit Sub
                         End If
 
+                    Case "E"
+
+                        _depthElement = argValue
+
                     Case "A"
 
                         attributeName = argValue
