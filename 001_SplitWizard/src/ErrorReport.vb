@@ -7,6 +7,10 @@ Imports System.Web
 ''' Shows the crash trace kept by SplitDialog and can post it to the vendor's error-report endpoint.
 ''' </summary>
 Public Class ErrorReport
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     Private Sub ErrorReport_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.CenterToParent()
         ' The first line names the product so a report can be identified once it leaves this form.
