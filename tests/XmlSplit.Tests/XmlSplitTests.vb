@@ -118,6 +118,15 @@ Public Class XmlSplitTests
     End Sub
 
     <Fact>
+    Public Sub TheLicenceServerRefusesTheRegistration()
+        Using New StandIns()
+            XmlSplitter.ErrorCode = 0
+            Assert.False([Call](New XmlSplitter(), "RegisterOnline", "key"))
+            Assert.Equal(21, XmlSplitter.ErrorCode)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub QueriesGiveTheSizeLimitAndTheLicenceState()
         Assert.Equal(1000, Behind(dir, "y=1"))
         Assert.Equal(50, Behind(dir, "z=1"))
