@@ -125,6 +125,8 @@ Class SplitExecute
 
         ' get file extension out of the filename
         If Not String.IsNullOrEmpty(ext) Then _fileNoExt = _fileNoExt.Replace(ext, "")
+        ' An output name without a dot is numbered as a whole: "C:\out\part" gives "C:\out\part1".
+        _dir = outputFile
 
         ' get the "include" file text
         If File.Exists(includeFile) Then

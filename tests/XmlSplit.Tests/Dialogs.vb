@@ -38,6 +38,12 @@ Friend Module Dialogs
         Return seen
     End Function
 
+    ''' <summary>Types path into an open or save file dialog; returns the caption of the button to click.</summary>
+    Friend Function ChooseFile(ByVal dialog As Form, ByVal path As String) As String
+        dialog.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        Return If(Find(Of Button)(dialog, "Save") Is Nothing, "Open", "Save")
+    End Function
+
     ''' <summary>The control of type T in parent, at any depth, whose Text or Name is given.</summary>
     Friend Function Find(Of T As Control)(ByVal parent As Control, ByVal textOrName As String) As T
         For Each c As Control In parent.Controls
