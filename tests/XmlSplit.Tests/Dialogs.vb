@@ -20,7 +20,7 @@ Friend Module Dialogs
             Sub()
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
                 If dialog Is Nothing OrElse Not answered.Add(dialog) Then Return
-                Dim text As String = If(TypeOf dialog Is Form AndAlso MessageText.DeclaringType.IsInstanceOfType(dialog), CStr(MessageText.GetValue(dialog)), dialog.GetType().Name)
+                Dim text As String = If(MessageText.DeclaringType.IsInstanceOfType(dialog), CStr(MessageText.GetValue(dialog)), dialog.GetType().Name)
                 seen.Add(text)
                 Dim caption As String = If(answer Is Nothing, Nothing, answer(dialog, text))
                 If caption Is Nothing Then

@@ -54,8 +54,8 @@ Public Class WizardJobTests
     End Sub
 
     ''' <summary>Clicks Generate Script and returns the Results window it shows.</summary>
-    Private Function Generate(Optional ByRef seen As List(Of String) = Nothing) As Results
-        seen = Answering(Sub() Find(Of Button)(wizard, "btnStart").PerformClick())
+    Private Function Generate() As Results
+        Answering(Sub() Find(Of Button)(wizard, "btnStart").PerformClick())
         Return Application.OpenForms.OfType(Of Results)().Single()
     End Function
 
@@ -274,7 +274,6 @@ Public Class WizardJobTests
                 Return If(text = "DialogForm", ChooseFile(f, Splitter.Exe), Nothing)
             End Function
         Dim seen As List(Of String) = Answering(Sub() GetType(IntroForm).GetMethod("btnRegister_Click", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(New IntroForm(), {Nothing, EventArgs.Empty}), answer)
-        Assert.True(seen.Count > 1, String.Join("|", seen))
         Assert.Equal("RegForm", seen(seen.Count - 2))
         Assert.Equal(KeyMaterial.ExitCodeText & "17" & Environment.NewLine & KeyMaterial.ErrorCodeText & Environment.NewLine & KeyMaterial.TryAgain, seen.Last())
         seen = Answering(Sub() ClickToolbar("toolStripLabelRegister"), answer)
