@@ -17,11 +17,11 @@ Friend Module Splitter
         "  <note kind=""b"">4</note>" & vbLf & "  <note kind=""c"">5</note>" & vbLf & "</list>"
     Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
 
-    ''' <summary>A new empty folder holding one input file, list.xml, with the given text.</summary>
-    Friend Function Folder(Optional ByVal xml As String = Sample) As String
+    ''' <summary>A new folder holding one input file, list.xml, with the Sample text.</summary>
+    Friend Function Folder() As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "xmlsplit-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
-        File.WriteAllText(Path.Combine(dir, "list.xml"), xml)
+        File.WriteAllText(Path.Combine(dir, "list.xml"), Sample)
         Return dir
     End Function
 
