@@ -188,7 +188,11 @@ Class Program
             output += "Example(note that some parameters have the optional leading slash):" & Environment.NewLine
             output += "xmlsplit x=" & Chr(34) & "c:\mydata\myxmlfile.xml" & Chr(34) & " /s=1 /f=1000 d=2 c=2 b=1 o=" & Chr(34) & "c:\temp\output.xml" & Chr(34) & " r=rootelement"
 
-            Console.WindowWidth = 110
+            Try
+                Console.WindowWidth = 110
+            Catch ex As Exception
+                'A narrow buffer or a terminal that can't be resized keeps its width; the help is shown all the same.
+            End Try
             Console.WriteLine(output)
             Console.SetCursorPosition(0, 0)
             Console.ReadLine()
@@ -228,6 +232,7 @@ Class Program
                     '##############Load the insert text if specified
                     If insertFileName <> String.Empty AndAlso nsSearchStringIn <> String.Empty Then
                         CreateIncludeFile()
+                        If ErrorCode <> 0 Then Return ErrorCode
                     End If
                     If insertFileName <> String.Empty Then
                         insertText = ReadInsertFile()
@@ -302,6 +307,9 @@ Class Program
                 If regKey IsNot Nothing Then
                     regKey.Close()
                 End If
+                If outputWriter IsNot Nothing Then
+                    outputWriter.Close()
+                End If
             End Try
 
             Return ErrorCode
@@ -361,7 +369,7 @@ Class Program
                     Case "S"
 
                         If Integer.TryParse(argValue, _splitMethod) = False Then
-                            Exit Sub
+                            Continue For
                         End If
 
                     Case "F"
@@ -398,7 +406,7 @@ Class Program
                         baseOutputFile = argValue
 
                     Case "H"
-                        headerElement = "true"
+                        If argValue.ToLower() <> "false" Then headerElement = "true"
 
                     Case "R"
 
@@ -547,7 +555,7 @@ Class Program
 
                     Case "W"
                         If Integer.TryParse(argValue, includeDoctype) = False Then
-                            Exit Sub
+                            Continue For
                         End If
 
                     Case "Y"
@@ -1070,7 +1078,7 @@ Class Program
                     If xmlr.Depth = 0 AndAlso String.IsNullOrEmpty(xmlr.NamespaceURI) = False Then
                         namespaceString = xmlr.NamespaceURI
 
-                    ElseIf String.IsNullOrEmpty(xmlr.NamespaceURI) = False AndAlso xmlr.NamespaceURI <> namespaceString AndAlso xmlr.Depth = _depth Then
+                    ElseIf String.IsNullOrEmpty(xmlr.NamespaceURI) = False AndAlso xmlr.NamespaceURI <> namespaceString AndAlso xmlr.Depth = _depth AndAlso (String.IsNullOrEmpty(_depthElement) OrElse xmlr.Name = _depthElement) Then
                         namespaceString = xmlr.NamespaceURI
 
                         'output the end element tag and increment outputFileSequence, increment fragment Count and create the new output file
@@ -1102,7 +1110,7 @@ Class Program
 
                     End If
 
-                    If xmlr.Depth > 0 Then
+                    If xmlr.Depth > 0 AndAlso xmlr.Depth >= _depth Then
 
                         ProcessSubtree(outputWriter, xmlr.ReadSubtree())
                         elementCount += 1
@@ -1371,7 +1379,7 @@ Class Program
 
             Select Case nodeType
                 Case XmlNodeType.Text
-                    outputWriter.Write(nodeValue)
+                    outputWriter.Write(EncodeXml(nodeValue))
 
                 Case XmlNodeType.Comment
                     outputWriter.Write("<!--" & nodeValue & "-->")
@@ -1440,12 +1448,12 @@ Class Program
                                 declaration1 = String.Empty
                                 declaration2 = String.Empty
 
-                                'If there are no entities in the internal subset then the DOCTYPE node requires no square brackets
+                                'A public or system identifier goes between the name and the internal subset
                                 If r.AttributeCount = 0 Then
                                     declaration1 = " ["
                                     declaration2 = " ]>"
                                 Else
-                                    declaration1 = "["
+                                    declaration1 = If(r.GetAttribute("PUBLIC") Is Nothing, " SYSTEM", " PUBLIC """ & r.GetAttribute("PUBLIC") & """") & " """ & r.GetAttribute("SYSTEM") & """ ["
                                     declaration2 = "]>"
                                 End If
 
@@ -1676,8 +1684,8 @@ Class Program
                 outputWriter = New StreamWriter(outputFileName, False, New System.Text.UTF8Encoding(writeBOM, False))
             ElseIf (encoding.BodyName = "utf-16") Then
                 outputWriter = New StreamWriter(outputFileName, False, New UnicodeEncoding(False, writeBOM))
-            ElseIf encoding.BodyName.ToUpper() = "UNICODEFFFE" Then
-                outputWriter = New StreamWriter(outputFileName, False, New UnicodeEncoding(True, True))
+            ElseIf encoding.CodePage = 1201 Then
+                outputWriter = New StreamWriter(outputFileName, False, New UnicodeEncoding(True, writeBOM))
             ElseIf (encoding Is System.Text.Encoding.GetEncoding("iso-8859-1")) Then
                 outputWriter = New StreamWriter(outputFileName, False, System.Text.Encoding.GetEncoding("iso-8859-1"))
             Else

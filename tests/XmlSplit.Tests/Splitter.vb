@@ -31,8 +31,9 @@ Friend Module Splitter
         Assert.True(New XmlSplitter().EnsureSettingsFile())
     End Sub
 
-    Friend Function Run(ByVal dir As String, ByVal args As String, Optional ByRef output As String = Nothing) As Integer
-        Dim info As New ProcessStartInfo(Exe, args)
+    ''' <summary>Runs XmlSplit.exe, or program where one is named, in dir with args.</summary>
+    Friend Function Run(ByVal dir As String, ByVal args As String, Optional ByRef output As String = Nothing, Optional ByVal program As String = Nothing) As Integer
+        Dim info As New ProcessStartInfo(If(program, Exe), args)
         info.UseShellExecute = False
         info.WorkingDirectory = dir
         info.RedirectStandardOutput = True

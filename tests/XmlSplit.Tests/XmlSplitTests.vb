@@ -9,6 +9,9 @@ Public Class XmlSplitTests
         Assert.Equal(29, Run(dir, "", output))
         Assert.Contains("x=Xml File", output)
         Assert.Equal(29, Run(dir, "?"))
+        ' On a terminal, whose window the program can't widen here.
+        Run(dir, "-qec ""mono " & Exe & """ /dev/null", output, "script")
+        Assert.Contains("x=Xml File", output)
     End Sub
 
     <Fact>
@@ -56,6 +59,16 @@ Public Class XmlSplitTests
         Assert.Contains("<b:i", files(2))
         Assert.Contains("<!--Created With XmlSplit", files(3))
         Assert.Equal(1, XmlSplitter.GetTrialRunCount())
+        ' d= reaches elements below depth 1; e= lets only elements of that name start a file.
+        File.WriteAllText(Path.Combine(dir, "deep.xml"), "<r xmlns:a='urn:a' xmlns:b='urn:b'><g><a:i>1</a:i><b:i>2</b:i></g><g><b:i>3</b:i><a:i>4</a:i></g></r>")
+        Assert.Equal(0, Run(dir, "x=deep.xml s=4 d=2 o=deep.xml"))
+        files = Outputs(dir, "deep")
+        Assert.Equal(4, files.Length)
+        Assert.Contains(">3</b:i>", files(2))
+        Assert.Equal(0, Run(dir, "x=ns.xml s=4 d=1 e=b:i o=e.xml"))
+        files = Outputs(dir, "e")
+        Assert.Equal(2, files.Length)
+        Assert.Contains(">4</a:i>", files(1))
     End Sub
 
     <Fact>
