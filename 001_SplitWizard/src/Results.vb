@@ -8,7 +8,8 @@ Imports System.IO
 ''' </summary>
 Public Class Results
     ''' <summary>
-    ''' Once a path is set, Run executes that saved file instead of a temp copy.
+    ''' Once a path is set, Run writes the current text to that saved file and executes it instead
+    ''' of a temp copy.
     ''' </summary>
     Private WSHtempfile As String = String.Empty
     Private PStempfile As String = String.Empty
@@ -48,8 +49,8 @@ Public Class Results
     End Sub
 
     ''' <summary>
-    ''' Each activation reloads both boxes from SplitDialog. An edit that no Save or Run click has
-    ''' copied back is replaced here.
+    ''' Each activation reloads both boxes from SplitDialog, which holds the edits copied back when
+    ''' the form was last deactivated, or the text of a newer Generate Script.
     ''' </summary>
     Private Sub Results_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Me.txtWSH.Text = SplitDialog.WSHcommand
@@ -69,6 +70,11 @@ Public Class Results
             Me.gbxPS.Visible = True
             Me.gbxWSH.Text = "Windows Script Host (must be installed and configured to run scripts)"
         End If
+    End Sub
+
+    Private Sub Results_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+        SplitDialog.WSHcommand = txtWSH.Text
+        SplitDialog.PScommand = txtPS.Text
     End Sub
 
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
@@ -165,9 +171,10 @@ Public Class Results
             Me.lblWSHExitcode.Text = String.Empty
             Try
                 ' 12 is the length of "xmlsplit.exe". For "C:\Tools\xmlsplit.exe in.xml out.xml",
-                ' the file is "C:\Tools\xmlsplit.exe" and the args are " in.xml out.xml".
-                Dim args As String = strWindowsScriptingHost.Substring(strWindowsScriptingHost.ToLower.IndexOf("xmlsplit.exe") + 12)
-                strWindowsScriptingHost = strWindowsScriptingHost.Substring(0, strWindowsScriptingHost.ToLower.IndexOf("xmlsplit.exe") + 12)
+                ' the file is "C:\Tools\xmlsplit.exe" and the args are " in.xml out.xml". The quotes
+                ' of a quoted path, as in "C:\My Tools\xmlsplit.exe" in.xml, are dropped.
+                Dim args As String = strWindowsScriptingHost.Substring(strWindowsScriptingHost.ToLower.IndexOf("xmlsplit.exe") + 12).TrimStart(""""c)
+                strWindowsScriptingHost = strWindowsScriptingHost.Substring(0, strWindowsScriptingHost.ToLower.IndexOf("xmlsplit.exe") + 12).Trim().TrimStart(""""c)
 
 
                 ' Create instance of Process class
@@ -189,27 +196,28 @@ Public Class Results
                     Dim exitcode As Integer = p.ExitCode
                     Me.lblWSHExitcode.Text = "Exit code = " & exitcode.ToString() & Environment.NewLine & "(zero indicates success.)"
                 End If
+                p.Close()
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try
         Else
             Dim tempfilename As String = String.Empty
 
-            'Save the script in a temp file
+            'Save the script in a temp file, or in the saved file, so that the current text runs
             If String.IsNullOrEmpty(WSHtempfile) Then
                 tempfilename = TempDir + "\temp.vbs"
-                Try
-                    Using sw As New StreamWriter(tempfilename, False)
-                        sw.Write(txtWSH.Text)
-                        sw.Close()
-                    End Using
-                Catch writeException As IOException
-                    MessageBox.Show("Error creating temporary script file: " & Environment.NewLine & writeException.Message)
-                End Try
             Else
-                ' The saved file runs as it is on disk, so edits made after saving are not in it.
                 tempfilename = WSHtempfile 'use current saved file
             End If
+            Try
+                Using sw As New StreamWriter(tempfilename, False)
+                    sw.Write(txtWSH.Text)
+                    sw.Close()
+                End Using
+            Catch writeException As IOException
+                MessageBox.Show("Error creating temporary script file: " & Environment.NewLine & writeException.Message)
+                Return
+            End Try
 
             'Now run the temp file
             Me.lblWSHExitcode.Text = String.Empty
@@ -234,34 +242,37 @@ Public Class Results
         If Me.PSChanged Then SplitDialog.PScommand = txtPS.Text
         Dim tempfilename As String = String.Empty
 
-        'Save the script in a temp file
+        'Save the script in a temp file, or in the saved file, so that the current text runs
         If String.IsNullOrEmpty(PStempfile) Then
             tempfilename = TempDir + "\temp.ps1"
-            Try
-                Using sw As New StreamWriter(tempfilename, False)
-                    sw.Write(txtPS.Text)
-                    sw.Close()
-                End Using
-            Catch writeException As IOException
-                MessageBox.Show("Error creating temporary script file: " & Environment.NewLine & writeException.Message)
-            End Try
         Else
             tempfilename = PStempfile 'use current saved file
         End If
+        Try
+            Using sw As New StreamWriter(tempfilename, False)
+                sw.Write(txtPS.Text)
+                sw.Close()
+            End Using
+        Catch writeException As IOException
+            MessageBox.Show("Error creating temporary script file: " & Environment.NewLine & writeException.Message)
+            Return
+        End Try
 
         'Now run the temp file
         Me.lblPSExitcode.Text = String.Empty
         Dim powershellExitcode As Integer
         Try
             ' Create instance of Process class
-            Dim p As Process = Process.Start("powershell.exe", """" + tempfilename + """")
+            ' -File runs the script file; without it the path is read as a command and split at spaces.
+            Dim p As Process = Process.Start("powershell.exe", "-File """ + tempfilename + """")
             Do
                 'loop until exit
             Loop Until p.HasExited
 
             powershellExitcode = p.ExitCode
             p.Close()
-            ' Only exit code 1 is reported, and lblPSExitcode stays empty for every code.
+            Me.lblPSExitcode.Text = "Exit code = " & powershellExitcode.ToString() & Environment.NewLine & "(zero indicates success.)"
+            ' Exit code 1 is also reported in a message.
             If powershellExitcode = 1 Then
                 Me.BringToFront()
                 MessageBox.Show("Powershell exection error: " & Environment.NewLine & "Is Microsoft Powershell installed and configured to run scripts?")

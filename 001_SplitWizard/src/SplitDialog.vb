@@ -574,7 +574,6 @@ Public Class SplitDialog
 
             Else
                 WSHcommand &= " /o=""" & outputFileName & """"
-                PScommand = WSHcommand
             End If
 
             JoinCodeLine()
@@ -744,6 +743,7 @@ Public Class SplitDialog
                 PScommand &= "/x=$x"
             Else
                 WSHcommand = WSHcommand + " /x=""" & txtXmlFile.Text & """"
+                PScommand = WSHcommand
             End If
             scriptDeclarations &= "x,"
 
@@ -1068,13 +1068,13 @@ Public Class SplitDialog
             If Not String.IsNullOrEmpty(txtXmlFile.Text) AndAlso File.Exists(txtXmlFile.Text) Then
                 IncludeDialog.InitialDirectory = New FileInfo(txtXmlFile.Text).DirectoryName
             Else
-                IncludeDialog.InitialDirectory = Environment.SpecialFolder.Recent.ToString
+                IncludeDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Recent)
             End If
 
         ElseIf File.Exists(txtIncludeFile.Text) Then
             IncludeDialog.InitialDirectory = New FileInfo(txtIncludeFile.Text).DirectoryName
         Else
-            IncludeDialog.InitialDirectory = Environment.SpecialFolder.Recent.ToString
+            IncludeDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Recent)
         End If
 
         IncludeDialog.Filter = "All files (*.*)|*.*"
@@ -1093,7 +1093,7 @@ Public Class SplitDialog
             If Not String.IsNullOrEmpty(txtXmlFile.Text) AndAlso File.Exists(txtXmlFile.Text) Then
                 AppendDialog.InitialDirectory = New FileInfo(txtXmlFile.Text).DirectoryName
             Else
-                AppendDialog.InitialDirectory = Environment.SpecialFolder.Recent.ToString
+                AppendDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Recent)
             End If
 
         ElseIf File.Exists(txtAppendFile.Text) Then
@@ -1379,14 +1379,14 @@ Public Class SplitDialog
                     Clipboard.SetText(selected, TextDataFormat.Text)
                 Case "Cut"
                     Clipboard.SetText(selected, TextDataFormat.Text)
-                    CType(c, TextBox).Text = txt.Replace(selected, "")
+                    CType(c, TextBox).Text = txt.Remove(CType(c, TextBox).SelectionStart, selected.Length)
                 Case "Paste"
                     Dim pos As Integer = CType(c, TextBox).SelectionStart
                     Dim pasted As String = Clipboard.GetText(TextDataFormat.Text)
                     If CType(c, TextBox).SelectionLength = 0 Then
                         CType(c, TextBox).Text = txt.Insert(pos, pasted)
                     Else
-                        CType(c, TextBox).Text = txt.Replace(selected, pasted)
+                        CType(c, TextBox).Text = txt.Remove(pos, selected.Length).Insert(pos, pasted)
                     End If
                 Case "Select All"
                     CType(c, TextBox).SelectionStart = 0
@@ -1609,10 +1609,12 @@ Public Class SplitDialog
         Dim writeable As Boolean = True
         Try
             ' Verify that the selected file location is valid
-            If IsOutput Then
-                ' Only output paths are probed. The file is created or truncated with a short text
-                ' and then deleted, so an existing file at the output path is gone after this
-                ' check. Input, include and append paths always pass.
+            If IsOutput AndAlso File.Exists(FileToWrite) Then
+                ' An existing file at the output path is only opened for writing, so its data stays.
+                File.Open(FileToWrite, FileMode.Open, FileAccess.Write).Close()
+            ElseIf IsOutput Then
+                ' Only output paths are probed. A new file is created with a short text and then
+                ' deleted. Input, include and append paths always pass.
                 Using sw As StreamWriter = New StreamWriter(FileToWrite, False)
                     sw.Write("xml")
                     sw.Close()

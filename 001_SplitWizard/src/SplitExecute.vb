@@ -214,19 +214,25 @@ Class SplitExecute
     ''' </summary>
     Private Sub start_work(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
 
-        Select Case _splitOption
+        Try
+            Select Case _splitOption
 
-            Case 1
-                SplitByElement(sender, e)
-            Case 2
-                SplitByDepth(sender, e)
-            Case 3
-                SplitByUniqueValue(sender, e)
-            Case 4
-                SplitByNamespace(sender, e)
-            Case 5
-                SplitByNode(sender, e)
-        End Select
+                Case 1
+                    SplitByElement(sender, e)
+                Case 2
+                    SplitByDepth(sender, e)
+                Case 3
+                    SplitByUniqueValue(sender, e)
+                Case 4
+                    SplitByNamespace(sender, e)
+                Case 5
+                    SplitByNode(sender, e)
+            End Select
+        Finally
+            ' A split that fails part way still releases the source and the current output file.
+            If reader IsNot Nothing Then reader.Close()
+            If _writer IsNot Nothing Then _writer.Close()
+        End Try
 
     End Sub
     ''' <summary>
@@ -950,8 +956,9 @@ Class SplitExecute
 
                 End If
 
-                ' add the file node and increment the element counter
-                If reader.Depth > 0 Then
+                ' add the file node and increment the element counter; elements above elementDepth
+                ' are read into, so that the elements at elementDepth are examined
+                If reader.Depth > 0 AndAlso reader.Depth >= elementDepth Then
                     AddFileNode(_writer, reader.ReadSubtree)
                     _currElementNum += 1
                 End If
@@ -1009,6 +1016,7 @@ Class SplitExecute
 
         If nodeTypes.Count = 0 Then
             MessageBox.Show("No XML nodetypes selected.", "XMLMax", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            splitCancelled = True
             bw.CancelAsync()
             Exit Sub
         End If
@@ -1171,7 +1179,7 @@ Class SplitExecute
         Select Case nodeType
 
             Case XmlNodeType.Text
-                _writer.Write(value)
+                _writer.Write(MakeEntities(value))
 
             Case XmlNodeType.Comment
                 _writer.Write("<!--" & value & "-->")
@@ -1196,18 +1204,14 @@ Class SplitExecute
         Try
 
             ' Encodings are matched by reference with Is, so a branch runs only when xmlEncoding
-            ' is the exact instance tested. The first UTF8Encoding argument, False, leaves out the
-            ' byte order mark. The second, WriteBOM, only makes the encoder throw on invalid
-            ' characters.
+            ' is the exact instance tested. UTF-8 and UTF-16 get a byte order mark only when
+            ' WriteBOM is True.
             If xmlEncoding Is Encoding.UTF8 Then
-                'UTF8Encoding(False, WriteBOM) BOM-less UTF-8
-                _writer = New StreamWriter(file, False, New UTF8Encoding(False, WriteBOM))
+                _writer = New StreamWriter(file, False, New UTF8Encoding(WriteBOM))
             ElseIf xmlEncoding Is Encoding.Unicode Then
-                ' Little-endian UTF-16 gets a byte order mark only when WriteBOM is True.
                 _writer = New StreamWriter(file, False, New UnicodeEncoding(False, WriteBOM))
             ElseIf xmlEncoding Is Encoding.BigEndianUnicode Then
-                ' Big-endian UTF-16 always gets a byte order mark, whatever WriteBOM says.
-                _writer = New StreamWriter(file, False, New UnicodeEncoding(True, True))
+                _writer = New StreamWriter(file, False, New UnicodeEncoding(True, WriteBOM))
             ElseIf xmlEncoding Is Encoding.GetEncoding("iso-8859-1") Then
                 _writer = New StreamWriter(file, False, Encoding.GetEncoding("iso-8859-1"))
                 ' write the header here for "iso-8859-1" encoded files
@@ -1216,9 +1220,11 @@ Class SplitExecute
                 End If
             End If
 
-        Catch ex As IOException
-            ' Stop processing if the user chooses a read-only file like the source xml file
+        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+            ' Stop processing if the user chooses a read-only file like the source xml file. What
+            ' the split still writes before it stops goes nowhere.
             MessageBox.Show("Unable to create or write to a split file: " & Environment.NewLine & ex.Message)
+            _writer = New StreamWriter(Stream.Null)
             splitCancelled = True
             bw.CancelAsync()
         End Try
@@ -1558,7 +1564,7 @@ Class SplitExecute
             ' The first "<" byte marks where the real scan starts. With two-byte characters the
             ' stream is moved back one byte so that each later pair read lines up on that
             ' character.
-            While asciiChar <> docTypeBeginByte
+            While asciiChar <> docTypeBeginByte AndAlso asciiChar <> -1
                 asciiChar = fs.ReadByte
                 If asciiChar = docTypeBeginByte Then
                     ' we found a "<" char.  Set this position to start our search
@@ -1611,7 +1617,7 @@ Class SplitExecute
                                                 If asciiChar = 69 Then    ' E
                                                     ' we have a doctype
                                                     ' read to the end of the doctype
-                                                    While asciiChar <> docTypeEnddByte
+                                                    While asciiChar <> docTypeEnddByte AndAlso asciiChar <> -1
 
                                                         asciiChar = ReadAsciiChar(charSize, fs)
                                                         counter += charSize
@@ -1620,14 +1626,14 @@ Class SplitExecute
                                                             counter += charSize
 
                                                             ' read to the end of the internal subset ']'
-                                                            While asciiChar <> docTypeEndKite
+                                                            While asciiChar <> docTypeEndKite AndAlso asciiChar <> -1
                                                                 counter += charSize
                                                                 asciiChar = ReadAsciiChar(charSize, fs)
                                                             End While
 
                                                             If asciiChar = docTypeEndKite Then
                                                                 ' read to the end of the DT ']>'
-                                                                While asciiChar <> docTypeEnddByte
+                                                                While asciiChar <> docTypeEnddByte AndAlso asciiChar <> -1
                                                                     counter += charSize
                                                                     asciiChar = ReadAsciiChar(charSize, fs)
                                                                 End While

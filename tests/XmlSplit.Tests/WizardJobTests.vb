@@ -77,12 +77,20 @@ Public Class WizardJobTests
         Pick("rbCommandLine")
         Pick("rbNSChanges")
         Box("txtNSDepth").Text = "1"
+        ' An existing file as the output base name is checked, not overwritten.
+        File.WriteAllText(Path.Combine(dir, "out.xml"), "keep")
         Dim results As Results = Generate()
+        Assert.Equal("keep", File.ReadAllText(Path.Combine(dir, "out.xml")))
         Dim command As String = Find(Of TextBox)(results, "txtWSH").Text
         Assert.Equal(Splitter.Exe & " /c=1 /d=1 /o=""" & Path.Combine(dir, "out.xml") & """ /r=list /s=4 /w=""1"" /x=""" & Path.Combine(dir, "list.xml") & """", command)
+        Assert.Equal(command, Find(Of TextBox)(results, "txtPS").Text)
         Assert.Empty(Answering(Sub() Find(Of Button)(results, "btnRunWSH").PerformClick()))
         Assert.StartsWith("Exit code = 0", Find(Of Label)(results, "lblWSHExitcode").Text)
         Assert.True(File.Exists(Path.Combine(dir, "out1.xml")))
+        ' A quoted executable path runs too.
+        Find(Of TextBox)(results, "txtWSH").Text = """" & Splitter.Exe & """" & command.Substring(Splitter.Exe.Length)
+        Assert.Empty(Answering(Sub() Find(Of Button)(results, "btnRunWSH").PerformClick()))
+        Assert.StartsWith("Exit code = 0", Find(Of Label)(results, "lblWSHExitcode").Text)
     End Sub
 
     <Fact>
@@ -96,7 +104,8 @@ Public Class WizardJobTests
         Assert.Contains("Set oExec=oShell.Exec(""" & Splitter.Exe & """ _", vbs)
         Assert.Contains("f=2", vbs)
         Assert.Contains("$cmd=""" & Splitter.Exe & """ + "" /c=$c /d=$d /f=$f /o=$o /r=$r /s=$s /w=$w /x=$x""", ps)
-        Dim saved As String() = {Path.Combine(dir, "split.vbs"), Path.Combine(dir, "split.ps1")}
+        Directory.CreateDirectory(Path.Combine(dir, "my scripts"))
+        Dim saved As String() = {Path.Combine(dir, "my scripts", "split.vbs"), Path.Combine(dir, "my scripts", "split.ps1")}
         Dim n As Integer = 0
         Answering(Sub()
                       Find(Of Button)(results, "btnSaveWSH").PerformClick()
@@ -104,12 +113,23 @@ Public Class WizardJobTests
                   End Sub, Function(f, text) ChooseFile(f, saved(Threading.Interlocked.Increment(n) - 1)))
         Assert.Equal(vbs, File.ReadAllText(saved(0)))
         Assert.Equal(ps, File.ReadAllText(saved(1)))
+        ' Edits made after saving outlast switching windows, and are what Run runs.
+        Find(Of TextBox)(results, "txtWSH").Text = vbs & vbCrLf & "' edited"
+        Find(Of TextBox)(results, "txtPS").Text = ps & vbCrLf & "# edited"
+        For Each raise As String In {"OnDeactivate", "OnActivated"}
+            GetType(Form).GetMethod(raise, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(results, {EventArgs.Empty})
+        Next
+        Assert.EndsWith("' edited", Find(Of TextBox)(results, "txtWSH").Text)
+        Assert.EndsWith("# edited", Find(Of TextBox)(results, "txtPS").Text)
         Using New StandIns()
             Assert.Empty(Answering(Sub()
                                        Find(Of Button)(results, "btnRunWSH").PerformClick()
                                        Find(Of Button)(results, "btnRunPS").PerformClick()
                                    End Sub))
         End Using
+        Assert.EndsWith("' edited", File.ReadAllText(saved(0)))
+        Assert.EndsWith("# edited", File.ReadAllText(saved(1)))
+        Assert.StartsWith("Exit code = 0", Find(Of Label)(results, "lblPSExitcode").Text)
     End Sub
 
     <Theory>
@@ -131,6 +151,28 @@ Public Class WizardJobTests
         Assert.Contains("<!--Created With XmlSplit", Outputs(dir, "out")(count - 1))
         Assert.Equal("Files created: " & count, wizard.Controls.OfType(Of StatusStrip)().Single().Items("fragCounter").Text)
         Assert.Equal(splits + 1, IntroForm.GetSplitCount())
+    End Sub
+
+    <Fact>
+    Public Sub NamespaceSplitReachesElementsBelowDepthOne()
+        File.WriteAllText(Path.Combine(dir, "list.xml"), "<list><g><i xmlns=""urn:a"">1</i><i xmlns=""urn:b"">2</i></g></list>")
+        Pick("rbNSChanges")
+        Box("txtNSDepth").Text = "2"
+        Assert.Equal({"Done. 3 files created."}, Split().ToArray())
+        Assert.Contains(">2</i>", Outputs(dir, "out")(2))
+    End Sub
+
+    <Fact>
+    Public Sub ASourceWithoutMarkupEndsTheSplitWithItsError()
+        File.WriteAllText(Path.Combine(dir, "list.xml"), "")
+        Box("txtNthElement").Text = "2"
+        Box("txtNthElementDepth").Text = "1"
+        Find(Of ComboBox)(wizard, "cboWriteDTD").Enabled = True
+        Find(Of ComboBox)(wizard, "cboWriteDTD").SelectedIndex = 0
+        Dim splits As Integer = IntroForm.GetSplitCount()
+        Dim seen As String = Split().Single()
+        Assert.DoesNotContain("Done", seen)
+        Assert.Equal(splits, IntroForm.GetSplitCount())
     End Sub
 
     <Fact>
