@@ -44,7 +44,7 @@ Class Program
 
     Private Shared Sub OnUnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
         'Adding this event handler avoids the Windows Error Reporting dialog
-        Environment.Exit(29)
+        Environment.Exit(XmlSplitter.UNHANDLEDEXCEPTION)
     End Sub
 
     ''' <summary>
@@ -95,7 +95,7 @@ Class Program
         Private httpResponse As HttpWebResponse
         Private regKey As RegistryKey
 
-        Private rootName As String = String.Empty
+        Private xmlFileName As String = String.Empty
         Private expirationDate As DateTime = New DateTime(2013, 4, 30)
         Private trialDays As Int32 = 15
         Private licFileSizeLimit As Int32 = 100000000
@@ -121,7 +121,7 @@ Class Program
         Private appendText As String = String.Empty
         Private searchString As String = String.Empty
         Private nodeTypes As String = String.Empty
-        Private rootRet As String = String.Empty
+        Private doctypeText As String = String.Empty
         Private outputFileSequence As Int32 = 1
         Private insertElement As String = String.Empty
         Private disclaimerFrequency As Int32 = 100
@@ -247,7 +247,7 @@ Class Program
                     End If
 
                     If encodingWasPassed = False Then
-                        SetEncodingFromFile(rootName)
+                        SetEncodingFromFile(xmlFileName)
                     End If
 
                     'split utility starts here with one of several methods for splitting the input xml.
@@ -364,7 +364,7 @@ Class Program
                             ErrorCode = 1
                             Exit Sub
                         End If
-                        rootName = argValue
+                        xmlFileName = argValue
 
                     Case "S"
 
@@ -579,7 +579,7 @@ Class Program
             End If
 
 
-            If rootName = String.Empty Then
+            If xmlFileName = String.Empty Then
                 ErrorCode = 1
                 Exit Sub
             End If
@@ -595,11 +595,11 @@ Class Program
             End If
 
             If licensedUser = False Then
-                If System.IO.File.Exists(rootName) = False Then
+                If System.IO.File.Exists(xmlFileName) = False Then
                     ErrorCode = 1
                     Exit Sub
                 End If
-                Dim fi As New System.IO.FileInfo(rootName)
+                Dim fi As New System.IO.FileInfo(xmlFileName)
                 If fi.Length > licFileSizeLimit Then
                     ErrorCode = ERRORCODE_INPUT_XML_FILE_TOO_LARGE
                     Exit Sub
@@ -681,9 +681,9 @@ Class Program
 
             WriteFilePreamble()
 
-            createEncodedXmlFragment(outputWriter)
+            WriteTrialMsg(outputWriter)
 
-            xmlr = New XmlTextReader(rootName, New NoOpNameTable())
+            xmlr = New XmlTextReader(xmlFileName, New NoOpNameTable())
             xmlr.ProhibitDtd = False
             xmlr.XmlResolver = Nothing
             xmlr.Namespaces = False
@@ -718,7 +718,7 @@ Class Program
                             outputWriter.Write(appendText)
                         End If
 
-                        createEncodedXmlFragment(outputWriter)
+                        WriteTrialMsg(outputWriter)
                         outputWriter.Flush()
                         outputWriter.Close()
 
@@ -742,7 +742,7 @@ Class Program
 
                         WriteHeader()
 
-                        createEncodedXmlFragment(outputWriter)
+                        WriteTrialMsg(outputWriter)
 
                     End If
 
@@ -771,7 +771,7 @@ Class Program
                 outputWriter.Write(appendText)
             End If
 
-            createEncodedXmlFragment(outputWriter)
+            WriteTrialMsg(outputWriter)
 
             outputWriter.Flush()
             outputWriter.Close()
@@ -810,7 +810,7 @@ Class Program
 
             WriteFilePreamble()
 
-            xmlr = New XmlTextReader(rootName)
+            xmlr = New XmlTextReader(xmlFileName)
             xmlr.ProhibitDtd = False
             xmlr.XmlResolver = Nothing
             xmlr.Namespaces = False
@@ -849,7 +849,7 @@ Class Program
                                 outputWriter.Write(appendText)
                             End If
 
-                            createEncodedXmlFragment(outputWriter)
+                            WriteTrialMsg(outputWriter)
                             outputWriter.Flush()
                             outputWriter.Close()
 
@@ -866,7 +866,7 @@ Class Program
                             CreateWriter(outputFile)
                             WriteFilePreamble()
                             WriteHeader()
-                            createEncodedXmlFragment(outputWriter)
+                            WriteTrialMsg(outputWriter)
                         End If
                         localName = xmlr.LocalName
                         ProcessSubtree(outputWriter, xmlr.ReadSubtree())
@@ -893,7 +893,7 @@ Class Program
             If String.IsNullOrEmpty(appendText) = False Then
                 outputWriter.Write(appendText)
             End If
-            createEncodedXmlFragment(outputWriter)
+            WriteTrialMsg(outputWriter)
             outputWriter.Close()
 
         End Sub
@@ -928,9 +928,9 @@ Class Program
             CreateWriter(outputFile)
             WriteFilePreamble()
 
-            createEncodedXmlFragment(outputWriter)
+            WriteTrialMsg(outputWriter)
 
-            xmlr = New XmlTextReader(rootName)
+            xmlr = New XmlTextReader(xmlFileName)
             xmlr.ProhibitDtd = False
             xmlr.XmlResolver = Nothing
             xmlr.Namespaces = False
@@ -969,7 +969,7 @@ Class Program
                                 outputWriter.Write(appendText)
                             End If
 
-                            createEncodedXmlFragment(outputWriter)
+                            WriteTrialMsg(outputWriter)
                             outputWriter.Flush()
                             outputWriter.Close()
                             AdjustDisclaimerFrequency()
@@ -994,7 +994,7 @@ Class Program
 
                         WriteHeader()
 
-                        createEncodedXmlFragment(outputWriter)
+                        WriteTrialMsg(outputWriter)
 
                         nodeCount += 1
                     End If
@@ -1021,7 +1021,7 @@ Class Program
             If String.IsNullOrEmpty(appendText) = False Then
                 outputWriter.Write(appendText)
             End If
-            createEncodedXmlFragment(outputWriter)
+            WriteTrialMsg(outputWriter)
             outputWriter.Close()
 
         End Sub
@@ -1050,7 +1050,7 @@ Class Program
             CreateWriter(outputFile)
             WriteFilePreamble()
 
-            xmlr = New XmlTextReader(rootName)
+            xmlr = New XmlTextReader(xmlFileName)
             xmlr.ProhibitDtd = False
             xmlr.XmlResolver = Nothing
 
@@ -1106,7 +1106,7 @@ Class Program
 
                         WriteHeader()
 
-                        createEncodedXmlFragment(outputWriter)
+                        WriteTrialMsg(outputWriter)
 
                     End If
 
@@ -1134,7 +1134,7 @@ Class Program
 
             If String.IsNullOrEmpty(insertElement) = False Then
                 outputWriter.Write("</" & insertElement & ">")
-                createEncodedXmlFragment(outputWriter)
+                WriteTrialMsg(outputWriter)
             End If
             If String.IsNullOrEmpty(appendText) = False Then
                 outputWriter.Write(appendText)
@@ -1168,7 +1168,7 @@ Class Program
             CreateWriter(outputFile)
             WriteFilePreamble()
 
-            xmlr = New XmlTextReader(rootName, New NoOpNameTable())
+            xmlr = New XmlTextReader(xmlFileName, New NoOpNameTable())
             xmlr.Namespaces = False
             xmlr.ProhibitDtd = False
             xmlr.XmlResolver = Nothing
@@ -1223,7 +1223,7 @@ Class Program
 
                     WriteHeader()
 
-                    createEncodedXmlFragment(outputWriter)
+                    WriteTrialMsg(outputWriter)
 
                 ElseIf xmlr.Depth = 1 AndAlso xmlr.NodeType = XmlNodeType.Element Then
 
@@ -1242,7 +1242,7 @@ Class Program
 
             If String.IsNullOrEmpty(insertElement) = False Then
                 outputWriter.Write("</" & insertElement & ">")
-                createEncodedXmlFragment(outputWriter)
+                WriteTrialMsg(outputWriter)
             End If
             If String.IsNullOrEmpty(appendText) = False Then
                 outputWriter.Write(appendText)
@@ -1361,7 +1361,7 @@ Class Program
                             If reader.NodeType <> XmlNodeType.Whitespace And reader.NodeType <> XmlNodeType.Text And reader.NodeType <> XmlNodeType.EndElement Then
                                 nodeCount += 1
                                 If nodeCount Mod disclaimerFrequency = 0 Then
-                                    createEncodedXmlFragment(outputWriter)
+                                    WriteTrialMsg(outputWriter)
                                 End If
                             End If
 
@@ -1402,13 +1402,13 @@ Class Program
         End Sub
 
         Private Sub WriteDoctype()
-            If String.IsNullOrEmpty(rootRet) = False Then
+            If String.IsNullOrEmpty(doctypeText) = False Then
 
-                outputWriter.Write(rootRet)
+                outputWriter.Write(doctypeText)
 
             Else
 
-                Using sr As FileStream = New FileStream(rootName, FileMode.Open, FileAccess.Read)
+                Using sr As FileStream = New FileStream(xmlFileName, FileMode.Open, FileAccess.Read)
 
                     Dim dtd As String = FindDoctype(sr)
 
@@ -1425,7 +1425,7 @@ Class Program
                 xmlrs.ProhibitDtd = False
                 xmlrs.XmlResolver = Nothing
 
-                Dim r As XmlReader = XmlReader.Create(rootName, xmlrs)
+                Dim r As XmlReader = XmlReader.Create(xmlFileName, xmlrs)
 
                 Dim declaration1 As String
                 Dim declaration2 As String
@@ -1460,7 +1460,7 @@ Class Program
                                 declaration_final = "<!DOCTYPE " & r.Name & declaration1 & r.Value & declaration2
 
                                 outputWriter.Write(declaration_final)
-                                rootRet = declaration_final
+                                doctypeText = declaration_final
 
                             End If
 
@@ -1536,7 +1536,7 @@ Class Program
                             doctypeTagStart = FindTagStart(byteArray, byteStart)
                             If doctypeTagStart < 0 OrElse doctypeTagStart >= byteArray.Length - (offset * 3) Then Exit Do
 
-                            If byteArray(doctypeTagStart + offset) <> CInt(AscW("!")) OrElse byteArray(doctypeTagStart + (offset * 2)) <> CInt(AscW("D")) Then
+                            If byteArray(doctypeTagStart + offset) <> AscW("!") OrElse byteArray(doctypeTagStart + (offset * 2)) <> AscW("D") Then
                                 byteStart = doctypeTagStart + (offset * 3)
                                 doctypeTagStart = -1
                                 Continue Do
@@ -1600,7 +1600,7 @@ Class Program
             If srchStart >= byteArray.Length Then Return result '-1 is returned
 
             For i As Int32 = srchStart To byteArray.Length - 1
-                If byteArray(i) = CInt(AscW("<")) Then
+                If byteArray(i) = AscW("<") Then
                     result = i
                     Exit For
                 End If
@@ -1617,7 +1617,7 @@ Class Program
             If srchStart >= byteArray.Length Then Return result '-1 is returned
 
             For i As Int32 = srchStart To byteArray.Length - 1
-                If byteArray(i) = CInt(AscW(">")) Then
+                If byteArray(i) = AscW(">") Then
                     result = i
                     Exit For
                 End If
@@ -1642,7 +1642,7 @@ Class Program
             End If
         End Sub
 
-        Private Sub createEncodedXmlFragment(ByVal outputWriter As StreamWriter)
+        Private Sub WriteTrialMsg(ByVal outputWriter As StreamWriter)
             expirationDate = New DateTime(2013, 4, 30)
             If licensedUser = False OrElse isRegistered Then
                 Dim strDouble As String = disclaimerRand.NextDouble().ToString().Replace(".", "")
@@ -1709,7 +1709,7 @@ Class Program
             Dim elemFound As Boolean = False
             Dim subElemFound As Boolean = False
             outputWriter = New StreamWriter(insertFileName, False, encoding)
-            xmlr = New XmlTextReader(rootName)
+            xmlr = New XmlTextReader(xmlFileName)
             Using xmlr
                 xmlr.ProhibitDtd = False
                 xmlr.XmlResolver = Nothing
@@ -2304,10 +2304,10 @@ Class Program
                 outputWriter.Close()
             End If
 
-            Dim argString As String = Environment.CurrentDirectory & "\xmlsplit debug.txt"
+            Dim debugFile As String = Environment.CurrentDirectory & "\xmlsplit debug.txt"
 
             Try
-                tempWriter = New StreamWriter(argString)
+                tempWriter = New StreamWriter(debugFile)
                 outputWriter = tempWriter
                 Using tempWriter
                     outputWriter.WriteLine("CommandLine= " & Regex.Replace(Environment.CommandLine, "(^|\s)(/?[kK]=)\S+", "$1$2***"))

@@ -78,7 +78,7 @@ Friend Module Splitter
             If GetField(s, "insertFileName") <> "" Then SetField(s, "insertText", [Call](s, "ReadInsertFile"))
             Dim output As New FileInfo(GetField(s, "outputFile"))
             SetField(s, "baseName", output.Name.Replace(output.Extension, ""))
-            If Not GetField(s, "encodingWasPassed") Then [Call](s, "SetEncodingFromFile", GetField(s, "rootName"))
+            If Not GetField(s, "encodingWasPassed") Then [Call](s, "SetEncodingFromFile", GetField(s, "xmlFileName"))
             [Call](s, New String() {"", "SplitByFrequency", "SplitByElementName", "SplitByAttributeValue", "SplitByNamespace", "SplitByNodeType"}(GetField(s, "_splitMethod")))
             Return XmlSplitter.ErrorCode
         Finally
