@@ -55,7 +55,7 @@ Class SplitExecute
     Friend Shared nodeTypes As New List(Of String)
 
 
-    Private _dir As String = String.Empty
+    Private _baseOutputFile As String = String.Empty
     Private _fileNoExt As String = String.Empty
     Private _doctypeText As String = String.Empty
 
@@ -126,7 +126,7 @@ Class SplitExecute
         ' get file extension out of the filename
         If Not String.IsNullOrEmpty(ext) Then _fileNoExt = _fileNoExt.Replace(ext, "")
         ' An output name without a dot is numbered as a whole: "C:\out\part" gives "C:\out\part1".
-        _dir = outputFile
+        _baseOutputFile = outputFile
 
         ' get the "include" file text
         If File.Exists(includeFile) Then
@@ -268,7 +268,7 @@ Class SplitExecute
         If outputFile.IndexOf(".") > 0 Then
             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
         Else
-            outputFile = _dir & _elementNumCounter.ToString
+            outputFile = _baseOutputFile & _elementNumCounter.ToString
         End If
 
         ' create writer
@@ -347,7 +347,7 @@ Class SplitExecute
                         If outputFile.IndexOf(".") > 0 Then
                             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
                         Else
-                            outputFile = _dir & _elementNumCounter.ToString
+                            outputFile = _baseOutputFile & _elementNumCounter.ToString
                         End If
 
                         ' create writer
@@ -556,7 +556,7 @@ Class SplitExecute
         If outputFile.IndexOf(".") > 0 Then
             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
         Else
-            outputFile = _dir & _elementNumCounter.ToString
+            outputFile = _baseOutputFile & _elementNumCounter.ToString
         End If
 
         ' create writer
@@ -622,7 +622,7 @@ Class SplitExecute
                         If outputFile.IndexOf(".") > 0 Then
                             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
                         Else
-                            outputFile = _dir & _elementNumCounter.ToString
+                            outputFile = _baseOutputFile & _elementNumCounter.ToString
                         End If
 
                         ' create writer
@@ -718,7 +718,7 @@ Class SplitExecute
         If outputFile.IndexOf(".") > 0 Then
             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
         Else
-            outputFile = _dir & _elementNumCounter.ToString
+            outputFile = _baseOutputFile & _elementNumCounter.ToString
         End If
 
         ' create writer
@@ -779,7 +779,7 @@ Class SplitExecute
                     If outputFile.IndexOf(".") > 0 Then
                         outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
                     Else
-                        outputFile = _dir & _elementNumCounter.ToString
+                        outputFile = _baseOutputFile & _elementNumCounter.ToString
                     End If
 
                     ' create writer
@@ -868,7 +868,7 @@ Class SplitExecute
         If outputFile.IndexOf(".") > 0 Then
             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
         Else
-            outputFile = _dir & _elementNumCounter.ToString
+            outputFile = _baseOutputFile & _elementNumCounter.ToString
         End If
 
         ' create writer
@@ -935,7 +935,7 @@ Class SplitExecute
                     If outputFile.IndexOf(".") > 0 Then
                         outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
                     Else
-                        outputFile = _dir & _elementNumCounter.ToString
+                        outputFile = _baseOutputFile & _elementNumCounter.ToString
                     End If
 
                     ' create writer
@@ -1037,7 +1037,7 @@ Class SplitExecute
         If outputFile.IndexOf(".") > 0 Then
             outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
         Else
-            outputFile = _dir & _elementNumCounter.ToString
+            outputFile = _baseOutputFile & _elementNumCounter.ToString
         End If
 
         ' create writer
@@ -1100,7 +1100,7 @@ Class SplitExecute
                     If outputFile.IndexOf(".") > 0 Then
                         outputFile = outputFile.Insert(outputFile.LastIndexOf("."), _elementNumCounter.ToString)
                     Else
-                        outputFile = _dir & _elementNumCounter.ToString
+                        outputFile = _baseOutputFile & _elementNumCounter.ToString
                     End If
 
 
@@ -1548,9 +1548,9 @@ Class SplitExecute
         Dim startIndex As Int32 = 0
         Dim docTypeByte = 33        ' 33 = '!'
         Dim docTypeBeginByte = 60        ' 60 = '<'
-        Dim docTypeEnddByte = 62        ' 62 = '>'
-        Dim docTypeBeginKite = 91        ' 91 = '['
-        Dim docTypeEndKite = 93        ' 93 = ']'
+        Dim docTypeEndByte = 62        ' 62 = '>'
+        Dim docTypeBeginBracket = 91        ' 91 = '['
+        Dim docTypeEndBracket = 93        ' 93 = ']'
 
         Dim fsLen As Long = fs.Length
         Dim counter As Int32 = 0
@@ -1588,7 +1588,7 @@ Class SplitExecute
                 asciiChar = ReadAsciiChar(charSize, fs)
                 counter += charSize
 
-                If asciiChar = 60 Then  ' could be doctype, store the start of the doctype
+                If asciiChar = docTypeBeginByte Then  ' could be doctype, store the start of the doctype
                     startIndex = counter - charSize
                     asciiChar = ReadAsciiChar(charSize, fs)
                     counter += charSize
@@ -1617,28 +1617,28 @@ Class SplitExecute
                                                 If asciiChar = 69 Then    ' E
                                                     ' we have a doctype
                                                     ' read to the end of the doctype
-                                                    While asciiChar <> docTypeEnddByte AndAlso asciiChar <> -1
+                                                    While asciiChar <> docTypeEndByte AndAlso asciiChar <> -1
 
                                                         asciiChar = ReadAsciiChar(charSize, fs)
                                                         counter += charSize
-                                                        If asciiChar = docTypeBeginKite Then ' Start of DT Internal subset
+                                                        If asciiChar = docTypeBeginBracket Then ' Start of DT Internal subset
                                                             asciiChar = ReadAsciiChar(charSize, fs)
                                                             counter += charSize
 
                                                             ' read to the end of the internal subset ']'
-                                                            While asciiChar <> docTypeEndKite AndAlso asciiChar <> -1
+                                                            While asciiChar <> docTypeEndBracket AndAlso asciiChar <> -1
                                                                 counter += charSize
                                                                 asciiChar = ReadAsciiChar(charSize, fs)
                                                             End While
 
-                                                            If asciiChar = docTypeEndKite Then
+                                                            If asciiChar = docTypeEndBracket Then
                                                                 ' read to the end of the DT ']>'
-                                                                While asciiChar <> docTypeEnddByte AndAlso asciiChar <> -1
+                                                                While asciiChar <> docTypeEndByte AndAlso asciiChar <> -1
                                                                     counter += charSize
                                                                     asciiChar = ReadAsciiChar(charSize, fs)
                                                                 End While
 
-                                                                If asciiChar = docTypeEnddByte Then
+                                                                If asciiChar = docTypeEndByte Then
                                                                     FoundDT = True  ' Once we get past DOCTYPE, we're done
                                                                     Exit While
                                                                 End If
@@ -1649,7 +1649,7 @@ Class SplitExecute
 
                                                     End While
 
-                                                    If asciiChar = docTypeEnddByte Then
+                                                    If asciiChar = docTypeEndByte Then
                                                         FoundDT = True  ' Once we get past DOCTYPE, we're done
                                                     End If
 
