@@ -26,34 +26,34 @@ Public Class ErrorReport
     End Sub
 
     Private Sub btnSend_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSend.Click
-        Dim strRequest As HttpWebRequest = Nothing
+        Dim request As HttpWebRequest = Nothing
         Dim srResponse As StreamReader = Nothing
         Dim response As HttpWebResponse = Nothing
 
         Dim url As String = String.Empty
         url = KeyMaterial.SplitErrorReportPostURL
         Try
-            strRequest = TryCast(WebRequest.Create(url), HttpWebRequest)
-            strRequest.Method = KeyMaterial.webrequestMethod
+            request = TryCast(WebRequest.Create(url), HttpWebRequest)
+            request.Method = KeyMaterial.webrequestMethod
             Dim encoding As New UTF8Encoding()
             ' The body is the fixed form-data prefix followed by the URL-encoded report text and
             ' the product version on its last line.
             Dim formData As String = KeyMaterial.errorReportFormData & HttpUtility.UrlEncode(txtError.Text & Environment.NewLine & Me.ProductVersion)
             Dim dataBytes As Byte() = encoding.GetBytes(formData)
-            strRequest.ContentType = KeyMaterial.webrequestContentType
+            request.ContentType = KeyMaterial.webrequestContentType
             ' ContentLength must be the UTF-8 byte count, not the character count; for example,
             ' "é" is 1 character but 2 bytes.
-            strRequest.ContentLength = dataBytes.Length
+            request.ContentLength = dataBytes.Length
             ' 20000 ms is a 20-second limit for the request.
-            strRequest.Timeout = 20000
-            Dim poststream As Stream = strRequest.GetRequestStream()
+            request.Timeout = 20000
+            Dim poststream As Stream = request.GetRequestStream()
             poststream.Write(dataBytes, 0, dataBytes.Length)
             poststream.Close()
 
             ' pause 1 second
             System.Threading.Thread.Sleep(1000)
             ' get response
-            response = GetResponse(strRequest)
+            response = GetResponse(request)
             Dim streamResponse As Stream = response.GetResponseStream()
             srResponse = New StreamReader(streamResponse)
             srResponse.ReadToEnd()

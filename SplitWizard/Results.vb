@@ -22,10 +22,10 @@ Public Class Results
     Private ownerForm As Form
 
 
-    Public Sub New(ByVal _SD As Form)
+    Public Sub New(ByVal dialog As Form)
         MyBase.New()
         Me.InitializeComponent()
-        Me.ownerForm = _SD
+        Me.ownerForm = dialog
     End Sub
 
     Private Sub Results_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -419,7 +419,7 @@ Partial Class SplitDialog
         Me.toolTip1.SetToolTip(Me.txtRootElement, "Root, or include file with root, is recommended so output files are well-formed xm" & _
                 "l. Do not include markup. Entities in attribute values must be in expanded form.")
         Me.txtRootElement.WordWrap = False
-        AddHandler Me.txtRootElement.TextChanged, AddressOf Me.btnRoot_TextChanged
+        AddHandler Me.txtRootElement.TextChanged, AddressOf Me.txtRootElement_TextChanged
         '
         'btnIncludeFile
         '

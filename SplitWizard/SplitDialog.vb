@@ -748,61 +748,61 @@ Public Class SplitDialog
             scriptDeclarations &= "x,"
 
             If rbFullScript.Checked Then
-                Dim strD As String = String.Empty
-                Dim strP As String = String.Empty
+                Dim wshScript As String = String.Empty
+                Dim psScript As String = String.Empty
                 If rbFullScript.Checked Then
                     ' Each option adds its letter and a comma, and x is always added last. So "Dim
                     ' a,d,f,o,s,x," becomes "Dim a,d,f,o,s,x".
                     If scriptDeclarations.EndsWith(",") Then
                         scriptDeclarations = scriptDeclarations.Remove(scriptDeclarations.Length - 1)
                     End If
-                    strD &= "' Create the Windows Script Host object" & System.Environment.NewLine
-                    strD &= " Set oShell=CreateObject(""WScript.shell"")" & System.Environment.NewLine
-                    strD &= scriptDeclarations & System.Environment.NewLine
-                    strD &= "' Variable assignments" & System.Environment.NewLine
-                    strD &= scriptFields & System.Environment.NewLine
-                    strD &= "' Command for executing the script" & System.Environment.NewLine
-                    strD &= "Set oExec=oShell.Exec(" & WSHcommand & ")" & System.Environment.NewLine
-                    strD &= "' Wait until script finishes execution" & System.Environment.NewLine
+                    wshScript &= "' Create the Windows Script Host object" & System.Environment.NewLine
+                    wshScript &= " Set oShell=CreateObject(""WScript.shell"")" & System.Environment.NewLine
+                    wshScript &= scriptDeclarations & System.Environment.NewLine
+                    wshScript &= "' Variable assignments" & System.Environment.NewLine
+                    wshScript &= scriptFields & System.Environment.NewLine
+                    wshScript &= "' Command for executing the script" & System.Environment.NewLine
+                    wshScript &= "Set oExec=oShell.Exec(" & WSHcommand & ")" & System.Environment.NewLine
+                    wshScript &= "' Wait until script finishes execution" & System.Environment.NewLine
                     ' Exec returns at once. The script polls Status, which stays 0 while XmlSplit
                     ' runs, every 100 ms, so ExitCode is read only after XmlSplit ends.
-                    strD &= "Do While( oExec.Status = 0)" & System.Environment.NewLine
-                    strD &= "WScript.Sleep 100" & System.Environment.NewLine
-                    strD &= "Loop" & System.Environment.NewLine
-                    strD &= "' Display the exit code: zero means no errors. Add comment character to block it." & System.Environment.NewLine
-                    strD &= "wscript.echo ""XmlSplit exit code ="" & oExec.ExitCode "
+                    wshScript &= "Do While( oExec.Status = 0)" & System.Environment.NewLine
+                    wshScript &= "WScript.Sleep 100" & System.Environment.NewLine
+                    wshScript &= "Loop" & System.Environment.NewLine
+                    wshScript &= "' Display the exit code: zero means no errors. Add comment character to block it." & System.Environment.NewLine
+                    wshScript &= "wscript.echo ""XmlSplit exit code ="" & oExec.ExitCode "
 
-                    strP &= " # Variable assignments" & System.Environment.NewLine
-                    strP &= PSscriptFields & System.Environment.NewLine
-                    strP &= " # Command for executing the script" & System.Environment.NewLine
+                    psScript &= " # Variable assignments" & System.Environment.NewLine
+                    psScript &= PSscriptFields & System.Environment.NewLine
+                    psScript &= " # Command for executing the script" & System.Environment.NewLine
                     ' $cmd gets the command built above plus the quote that closes its
                     ' double-quoted string.
-                    strP &= "$cmd=" & PScommand
-                    strP &= """"
-                    strP &= System.Environment.NewLine
-                    strP &= " # Display exeution message: comment to not show it" & System.Environment.NewLine
-                    strP &= """Executing XmlSplit...""" & System.Environment.NewLine
-                    strP &= " # execute the script" & System.Environment.NewLine
-                    strP &= "invoke-expression $cmd" & System.Environment.NewLine
-                    strP &= " # Display exit code: comment to block it" & System.Environment.NewLine
-                    strP &= """XmlSplit exit code = $LASTEXITCODE""" & System.Environment.NewLine
-                    strP &= " # Keep console window from closing: comment to close it" & System.Environment.NewLine
+                    psScript &= "$cmd=" & PScommand
+                    psScript &= """"
+                    psScript &= System.Environment.NewLine
+                    psScript &= " # Display exeution message: comment to not show it" & System.Environment.NewLine
+                    psScript &= """Executing XmlSplit...""" & System.Environment.NewLine
+                    psScript &= " # execute the script" & System.Environment.NewLine
+                    psScript &= "invoke-expression $cmd" & System.Environment.NewLine
+                    psScript &= " # Display exit code: comment to block it" & System.Environment.NewLine
+                    psScript &= """XmlSplit exit code = $LASTEXITCODE""" & System.Environment.NewLine
+                    psScript &= " # Keep console window from closing: comment to close it" & System.Environment.NewLine
                     ' A nested powershell.exe -noexit keeps the console open after the script
                     ' ends.
-                    strP &= "powershell.exe -noexit"
+                    psScript &= "powershell.exe -noexit"
 
                 Else
-                    strD = " Set oShell=CreateObject(""WScript.shell"")" & System.Environment.NewLine
-                    strD &= "Set oExec=oShell.Exec(" & WSHcommand & ")" & System.Environment.NewLine
-                    strD &= "Do While( oExec.Status = 0)" & System.Environment.NewLine
-                    strD &= "WScript.Sleep 100" & System.Environment.NewLine
-                    strD &= "Loop" & System.Environment.NewLine
-                    strD &= "wscript.echo ""XmlSplit exit code ="" & oExec.ExitCode "
+                    wshScript = " Set oShell=CreateObject(""WScript.shell"")" & System.Environment.NewLine
+                    wshScript &= "Set oExec=oShell.Exec(" & WSHcommand & ")" & System.Environment.NewLine
+                    wshScript &= "Do While( oExec.Status = 0)" & System.Environment.NewLine
+                    wshScript &= "WScript.Sleep 100" & System.Environment.NewLine
+                    wshScript &= "Loop" & System.Environment.NewLine
+                    wshScript &= "wscript.echo ""XmlSplit exit code ="" & oExec.ExitCode "
                 End If
                 ' From here WSHcommand and PScommand hold whole script texts, not commands.
                 ' IsFullScript, set below, tells the results window which form they are in.
-                WSHcommand = strD
-                PScommand = strP
+                WSHcommand = wshScript
+                PScommand = psScript
             End If
 
         Catch ex As Exception
@@ -1750,7 +1750,7 @@ Public Class SplitDialog
         ControlPaint.DrawBorder(e.Graphics, Border, Color.Black, ButtonBorderStyle.Solid)
     End Sub
 
-    Private Sub btnRoot_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtRootElement_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         rootElement = txtRootElement.Text
     End Sub
 
