@@ -828,8 +828,9 @@ Public Class SplitDialog
             SplitDialog.IsFullScript = False
         End If
 
-        ' Created on first use and then reused. Show is not modal, so the wizard stays usable.
-        If resultsform Is Nothing Then
+        ' Created on first use, and again once closed by its title bar; its Close button only
+        ' hides it, so it is reused. Show is not modal, so the wizard stays usable.
+        If resultsform Is Nothing OrElse resultsform.IsDisposed Then
             resultsform = New Results(Me)
         End If
 

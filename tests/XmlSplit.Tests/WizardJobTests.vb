@@ -91,6 +91,10 @@ Public Class WizardJobTests
         Find(Of TextBox)(results, "txtWSH").Text = """" & Splitter.Exe & """" & command.Substring(Splitter.Exe.Length)
         Assert.Empty(Answering(Sub() Find(Of Button)(results, "btnRunWSH").PerformClick()))
         Assert.StartsWith("Exit code = 0", Find(Of Label)(results, "lblWSHExitcode").Text)
+        ' Closed by its title bar's close button, the window opens again with the new command.
+        results.Close()
+        Box("txtNSDepth").Text = "2"
+        Assert.Contains(" /d=2 ", Find(Of TextBox)(Generate(), "txtWSH").Text)
     End Sub
 
     <Fact>
